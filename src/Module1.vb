@@ -88,7 +88,7 @@ Module Module1
             ' as matching rather than inside the changed block.
             If ((ls - 1 - i1) > 0) And ((ld - 1 - i2) > 0) Then
                 '最後の行で文字列が一致する行があればそこに戻る
-                While (fdata0(ls - 1) = fdata1(ld - 1))
+                While ((ls - 1 - i1) > 0) And ((ld - 1 - i2) > 0) And (fdata0(ls - 1) = fdata1(ld - 1))
                     ls = ls - 1
                     ld = ld - 1
                 End While
@@ -283,7 +283,7 @@ Module Module1
                         '一致したと思われる行に印
                         FData(0) = i
                         FData(1) = j
-                        fx2.Add(FData)
+                        fx2.Add(FData.Clone())
                         If fx2.Count >= p3 Then
                             Exit For
                         End If
@@ -357,7 +357,7 @@ Module Module1
                         '一致したと思われる行に印
                         FData(0) = i
                         FData(1) = j
-                        fx2.Add(FData)
+                        fx2.Add(FData.Clone())
                         If fx2.Count >= p3 * 2 Then
                             Exit For
                         End If
