@@ -15,7 +15,6 @@ Module Module1
         'p2：1行がどのくらい一致すれば同じ行と判定するか
         'p3：あまりに編集点が多い場合にあきらめる点数。
 
-        On Error Resume Next
         Dim fdata0() As String
         Dim fdata1() As String
         Dim fx2idx As Long
@@ -219,7 +218,6 @@ Module Module1
     Private Function FitAnalysis(ByRef fdata0() As String, ByRef fdata1() As String, _
          ByVal sumi0 As Long, ByVal sumi1 As Long, _
          ByVal p1 As Long, ByVal p2 As Long, ByVal p3 As Long) As Collection
-        On Error Resume Next
         Dim FData(1) As Object
         Dim i, j, k As Long, str As String
         Dim fx2 As Collection
