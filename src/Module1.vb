@@ -205,9 +205,7 @@ Module Module1
             End If
         Next i
 
-        Dim rk(0, 0) As String
-        rk = Result
-        Return rk
+        Return Result
     End Function
 
     ''' <summary>
