@@ -17,7 +17,7 @@ Module Module1
 
         Dim fdata0() As String
         Dim fdata1() As String
-        Dim fx2idx As Long
+        Dim baseRow As Long
         Dim i, i1, i2, j, k, ls, ld As Long
         Dim Result(4, 0) As String
 
@@ -51,8 +51,8 @@ Module Module1
             If (i1 >= UBound(fdata0)) And (i2 >= UBound(fdata1)) Then Exit Do
 
             ' 差異解析
-            Dim fx2 As Collection
-            fx2 = FitAnalysis(fdata0, fdata1, i1, i2, p1, p2, p3)
+            Dim candidates As Collection
+            candidates = FitAnalysis(fdata0, fdata1, i1, i2, p1, p2, p3)
 
             'ファイル末端
             ls = UBound(fdata0) + 1
@@ -61,23 +61,23 @@ Module Module1
             ld = UBound(fdata1) + 1
 
             '両方のファイルでまだ未処理の行がある
-            If fx2.Count = 1 Then
+            If candidates.Count = 1 Then
                 'whileにかからなかった
-                ls = fx2(1)(0)
-                ld = fx2(1)(1)
+                ls = candidates(1)(0)
+                ld = candidates(1)(1)
             Else
                 k = 0
 
                 'whileにかかった
                 '違う中で一番短い方を出力する
-                For i = 1 To fx2.Count
+                For i = 1 To candidates.Count
                     ' Cost is the lines skipped in both files; from i1 = 3, i2 = 3 the pair (5, 8)
                     ' costs 2 + 5 = 7. k = 0 means no candidate taken yet.
-                    j = fx2(i)(0) - i1 + fx2(i)(1) - i2
+                    j = candidates(i)(0) - i1 + candidates(i)(1) - i2
                     If (k = 0) Or (k > j) Then
                         k = j
-                        ls = fx2(i)(0)
-                        ld = fx2(i)(1)
+                        ls = candidates(i)(0)
+                        ld = candidates(i)(1)
                     End If
                 Next i
 
@@ -97,27 +97,27 @@ Module Module1
             ' paired, and the rest of both sides are set next to each other row by row.
             If ((ls - 1 - i1) > 0) And ((ld - 1 - i2) > 0) Then
                 ' 違いの出力
-                fx2idx = UBound(Result, 2)
+                baseRow = UBound(Result, 2)
                 k = i2
                 For i = i1 + 1 To ls - 1
                     For j = k + 1 To ld - 1
                         If Len(fdata0(i)) > p2 And fdata0(i) = fdata1(j) Then
                             ' i1 is reused as a counter here and reset to ls before the next pass.
-                            ' File 1 lines before the match fill rows after fx2idx beside file 0
+                            ' File 1 lines before the match fill rows after baseRow beside file 0
                             ' lines already there; rows are added only when those run out.
                             For i1 = k + 1 To j - 1
-                                If UBound(Result, 2) < fx2idx + i1 - k Then
+                                If UBound(Result, 2) < baseRow + i1 - k Then
                                     ReDim Preserve Result(4, UBound(Result, 2) + 1)
                                 End If
-                                Result(3, fx2idx + i1 - k) = i1
-                                Result(4, fx2idx + i1 - k) = fdata1(i1)
+                                Result(3, baseRow + i1 - k) = i1
+                                Result(4, baseRow + i1 - k) = fdata1(i1)
                             Next i1
                             ReDim Preserve Result(4, UBound(Result, 2) + 1)
                             Result(1, UBound(Result, 2)) = i
                             Result(2, UBound(Result, 2)) = fdata0(i)
                             Result(3, UBound(Result, 2)) = j
                             Result(4, UBound(Result, 2)) = fdata1(j)
-                            fx2idx = UBound(Result, 2)
+                            baseRow = UBound(Result, 2)
                             k = j
                             Exit For
                         End If
@@ -133,11 +133,11 @@ Module Module1
                 ' File 1 lines after the last matched pair are placed beside the trailing file 0
                 ' rows the same way.
                 For i = k + 1 To ld - 1
-                    If UBound(Result, 2) < fx2idx + i - k Then
+                    If UBound(Result, 2) < baseRow + i - k Then
                         ReDim Preserve Result(4, UBound(Result, 2) + 1)
                     End If
-                    Result(3, fx2idx + i - k) = i
-                    Result(4, fx2idx + i - k) = fdata1(i)
+                    Result(3, baseRow + i - k) = i
+                    Result(4, baseRow + i - k) = fdata1(i)
                 Next i
             Else
                 If ((ls - 1 - i1) > 0) And ((ld - 1 - i2) <= 0) Then
@@ -218,7 +218,7 @@ Module Module1
          ByVal p1 As Long, ByVal p2 As Long, ByVal p3 As Long) As Collection
         Dim FData(1) As Object
         Dim i, j, k As Long, str As String
-        Dim fx2 As Collection
+        Dim candidates As Collection
         Dim DiffFlg As Boolean
 
         ' Past-the-end entry, returned as is when file 0 has no lines left and the loop does not
@@ -226,9 +226,9 @@ Module Module1
         FData(0) = UBound(fdata0) + 1
         FData(1) = UBound(fdata1) + 1
 
-        fx2 = New Collection
+        candidates = New Collection
         '一致したと思われる行に印
-        fx2.Add(FData)
+        candidates.Add(FData)
 
         '取り合えず１行目が一致する
         DiffFlg = False
@@ -279,21 +279,21 @@ Module Module1
                         '一致したと思われる行に印
                         FData(0) = i
                         FData(1) = j
-                        fx2.Add(FData.Clone())
-                        If fx2.Count >= p3 Then
+                        candidates.Add(FData.Clone())
+                        If candidates.Count >= p3 Then
                             Exit For
                         End If
                     End If
 
                 Else
                     'DiffFlag=Falseの時
-                    fx2 = New Collection
+                    candidates = New Collection
                     ' The line above discards the past-the-end entry; if nothing is recorded later
                     ' the collection is empty and the caller falls back to the end of both files.
                     If fdata0(i) = fdata1(j) Then
                         FData(0) = i
                         FData(1) = j
-                        fx2.Add(FData)
+                        candidates.Add(FData)
                         Exit For
                     End If
                     DiffFlg = True
@@ -308,7 +308,7 @@ Module Module1
                     Exit For
                 End If
             End If
-            If fx2.Count >= p3 Then
+            If candidates.Count >= p3 Then
                 Exit For
             End If
         Next i
@@ -353,19 +353,19 @@ Module Module1
                         '一致したと思われる行に印
                         FData(0) = i
                         FData(1) = j
-                        fx2.Add(FData.Clone())
-                        If fx2.Count >= p3 * 2 Then
+                        candidates.Add(FData.Clone())
+                        If candidates.Count >= p3 * 2 Then
                             Exit For
                         End If
                     End If
                 Next i
-                If fx2.Count >= p3 * 2 Then
+                If candidates.Count >= p3 * 2 Then
                     Exit For
                 End If
             Next j
         End If
 
-        Return fx2
+        Return candidates
 
     End Function
 End Module
